@@ -46,7 +46,7 @@ Module SceneModule
 
 End Module
 
-Class Sprite
+Public Class Sprite
 	Private fHandle As Integer
 	Private fX As Double
 	Private fY As Double
