@@ -22,7 +22,8 @@ Public Class LauncherTests
                 Dim screen() As String = Xdo("getdisplaygeometry").Split()
                 Dim expected As String = If(fullScreen, screen(0) & "x" & screen(1), "640x480")
                 Assert.Contains("Geometry: " & expected, Xdo("getwindowgeometry", gameId))
-                ' Esc is held, as a player holds it, until the frame loop reads it.
+                ' The game window is focused and Esc held, as a player does, until the frame loop reads it.
+                Xdo("windowfocus", gameId)
                 Xdo("keydown", "Escape")
                 Assert.True(game.WaitForExit(10000))
                 Xdo("keyup", "Escape")
