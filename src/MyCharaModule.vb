@@ -91,10 +91,10 @@ Module MyCharaModule
 	End Sub
 
 	Public Function IsHit(pX1 As Integer, pY1 As Integer, pW1 As Integer, pH1 As Integer, pX2 As Integer, pY2 As Integer, pW2 As Integer, pH2 As Integer) As Boolean
-		Dim fSubX As Integer = System.Math.Abs(pX1 - pX2)
-		Dim fSubY As Integer = System.Math.Abs(pY1 - pY2)
-		' Hit extents are half-size sums: widths 32 and 16 give 24, so X positions must differ by
-		' less than 24.
+		Dim fSubX As Integer = System.Math.Abs((pX1 + pW1 / 2) - (pX2 + pW2 / 2))
+		Dim fSubY As Integer = System.Math.Abs((pY1 + pH1 / 2) - (pY2 + pH2 / 2))
+		' Positions are top-left corners, so centres are compared. Hit extents are half-size sums:
+		' widths 32 and 16 give 24, so the centres must differ by less than 24 in X.
 		Dim fHitX As Integer = pW1 / 2 + pW2 / 2
 		Dim fHitY As Integer = pH1 / 2 + pH2 / 2
 

@@ -96,7 +96,7 @@ Public Class GameTests
     Public Sub OtherColourTouchEndsGameAndReturnsToTitleAfter500Frames()
         PlayInit()
         Func = FUNC_MAIN
-        Dim ball As Ball = PlaceBall(CInt(Player().X), CInt(Player().Y) - 23)
+        Dim ball As Ball = PlaceBall(CInt(Player().X), CInt(Player().Y) - 15)
         If ball.Color = Player().Color Then ball.NextColor()
         HitCheck()
         Assert.Equal(FUNC_GAMEOVER, Func)
@@ -187,9 +187,10 @@ Public Class GameTests
     End Sub
 
     <Fact>
-    Public Sub IsHitOnlyBelowHalfSizeSums()
-        Assert.True(IsHit(100, 100, 32, 32, 123, 77, 16, 16))
-        Assert.False(IsHit(100, 100, 32, 32, 124, 100, 16, 16))
-        Assert.False(IsHit(100, 100, 32, 32, 100, 76, 16, 16))
+    Public Sub IsHitOnlyWhereTopLeftPlacedSpritesOverlap()
+        Assert.True(IsHit(100, 100, 32, 32, 131, 100, 16, 16))
+        Assert.False(IsHit(100, 100, 32, 32, 132, 100, 16, 16))
+        Assert.True(IsHit(100, 100, 32, 32, 100, 85, 16, 16))
+        Assert.False(IsHit(100, 100, 32, 32, 100, 84, 16, 16))
     End Sub
 End Class
