@@ -10,30 +10,30 @@ Module MainModule
     Sub Main()
         Form1.Hide()
         DxInit()
-        Func = 0
+        Func = FUNC_INIT
 
         ' One pass per frame: 0 load, 100 title, 200 set up play, 300 play, 400 clear, 500 game
         ' over, 600 quit.
         Do
             Call ClearDrawScreen()
             Select Case Func
-                Case 0
+                Case FUNC_INIT
                     ImageLoad()
                     GameInit()
-                    Func = 100
-                Case 100
+                    Func = FUNC_TITLE
+                Case FUNC_TITLE
                     Title()
-                Case 200
+                Case FUNC_PLAYINIT
                     PlayInit()
-                    Func = 300
-                Case 300
+                    Func = FUNC_MAIN
+                Case FUNC_MAIN
                     GameMain()
-                Case 400
+                Case FUNC_CLEAR
                     Clear()
-                    Func = 100
-                Case 500
+                    Func = FUNC_TITLE
+                Case FUNC_GAMEOVER
                     GameOver()
-                Case 600
+                Case FUNC_QUIT
                     Exit Do
 
             End Select
@@ -64,12 +64,12 @@ Module MainModule
 
     End Sub
     Sub Title()
-        Call SceneDraw(0)
+        Call SceneDraw(SCENE_TITLE)
 
         Dim vPad As Integer
         vPad = GetJoypadInputState(DX_INPUT_KEY_PAD1)
         If vPad And PAD_INPUT_10 Then
-            Func = 200
+            Func = FUNC_PLAYINIT
         End If
 
     End Sub
@@ -99,12 +99,12 @@ Module MainModule
 
     End Sub
     Sub GameOver()
-        Call SceneDraw(1)
+        Call SceneDraw(SCENE_GAMEOVER)
         Call ScoreDraw()
         ' Play returns to the title only when vWait reaches exactly zero.
         vWait = vWait - 1
         If vWait = 0 Then
-            Func = 100
+            Func = FUNC_TITLE
         End If
     End Sub
     Function CheckQuit() As Integer
