@@ -16,17 +16,17 @@ Public Class Ball
         Dim vDir As Integer
         Dim vDirs() As Integer = {-1, 1}
         ' GetRand(n) yields 0 to n, so colours 0 to 4 match the five loaded ball images.
-        Me.cColor = GetRand(4)
+        Me.cColor = GetRand(COLOR_MAX)
         Me.SetHandleEx()
         vRange = 608
         ' Spawns on the top edge with X from 0 to 608, moving 2 pixels per frame down and randomly
         ' left or right.
-        Me.X = 0 + GetRand(vRange)
+        Me.X = SCREEN_X + GetRand(vRange)
         Me.Y = 1
         vDir = GetRand(1)
         Me.fVX = vDirs(vDir) * 2
         Me.fVY = 2
-        Me.Revise = 0
+        Me.Revise = DFALSE
     End Sub
     Public Sub MoveEx()
         Me.Move(Me.fVX, Me.fVY)

@@ -58,7 +58,7 @@ Module BallModule
         For i = 0 To BallModule.BALL_MAX
             If BallExists(i) Then
                 oBall(i).MoveEx()
-                If oBall(i).Out = 1 Then
+                If oBall(i).Out = DTRUE Then
                     BoundBall(i)
                 End If
             End If
@@ -71,16 +71,16 @@ Module BallModule
             oBall(pid).X = 0
             oBall(pid).BoundX()
         End If
-        If oBall(pid).X + oBall(pid).Width > 640 Then
-            oBall(pid).X = 640 - oBall(pid).Width
+        If oBall(pid).X + oBall(pid).Width > SCREEN_W Then
+            oBall(pid).X = SCREEN_W - oBall(pid).Width
             oBall(pid).BoundX()
         End If
         If oBall(pid).Y < 0 Then
             oBall(pid).Y = 0
             oBall(pid).BoundY()
         End If
-        If oBall(pid).Y + oBall(pid).Height > 480 Then
-            oBall(pid).Y = 480 - oBall(pid).Height
+        If oBall(pid).Y + oBall(pid).Height > SCREEN_H Then
+            oBall(pid).Y = SCREEN_H - oBall(pid).Height
             oBall(pid).BoundY()
         End If
         ' Colour advances once per call, even when a corner hits two edges.

@@ -57,7 +57,7 @@ Module MyCharaModule
 		Dim fY As Integer
 		Dim fW As Integer
 		Dim fH As Integer
-		For ii As Integer = 0 To 50
+		For ii As Integer = 0 To BALL_MAX
 			If BallExists(ii) Then
 				fX = GetBallX(ii)
 				fY = GetBallY(ii)

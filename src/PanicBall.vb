@@ -80,10 +80,10 @@ Public Class Sprite
 			End If
 		End If
 
-		If fX + fW > 640 Then
+		If fX + fW > SCREEN_W Then
 			If fHosei = DTRUE Then
 				' A 32-wide sprite pushed to X 620 is clamped back to 608.
-				fX = 640 - fW
+				fX = SCREEN_W - fW
 			Else
 				fOut = DTRUE
 			End If
@@ -97,9 +97,9 @@ Public Class Sprite
 			End If
 		End If
 
-		If fY + fH > 480 Then
+		If fY + fH > SCREEN_H Then
 			If fHosei = DTRUE Then
-				fY = 480 - fH
+				fY = SCREEN_H - fH
 			Else
 				fOut = DTRUE
 			End If
